@@ -15,8 +15,8 @@ Module Module1
 
             Try
                 ' SetWindowSize throws when the requested size exceeds the largest possible window,
-                ' it and Clear when output has no console window, so failures are ignored and the report still
-                ' prints.
+                ' it and Clear when output has no console window, so failures are ignored and the report
+                ' still prints.
                 Console.Clear()
                 Console.SetWindowSize(160, 24)
             Catch

@@ -6,7 +6,7 @@ Module Module1
         Try
             Dim sIniFilePath As String = av.IniFilePath()
             Dim sProfileName As String = String.Empty
-            Dim sConnnectionString As String = String.Empty
+            Dim sConnectionString As String = String.Empty
             Dim sServer As String = String.Empty
             Dim sDatabase As String = String.Empty
             Dim sDBParm As String = String.Empty
@@ -31,8 +31,8 @@ Module Module1
                 Console.WriteLine()
 
                 If String.IsNullOrEmpty(sProfileName) = False Then
-                    sConnnectionString = av.GetConnectionStringFromDbProfile(sProfileName)
-                    Console.WriteLine(String.Format("ConnnectionString : ""{0}""", sConnnectionString))
+                    sConnectionString = av.GetConnectionStringFromDbProfile(sProfileName)
+                    Console.WriteLine(String.Format("ConnnectionString : ""{0}""", sConnectionString))
                     Console.WriteLine()
 
                     av.GetSqlcaFromDbProfile(sProfileName, sServer, sDatabase, sDBParm, sLock, sQuery)

@@ -36,7 +36,7 @@ Module Module1
                     Console.WriteLine()
 
                     av.GetSqlcaFromDbProfile(sProfileName, sServer, sDatabase, sDBParm, sLock, sQuery)
-                    Console.WriteLine(String.Format("Powerbuilder      :"))
+                    Console.WriteLine("Powerbuilder      :")
                     Console.WriteLine(String.Format("Server Name       : ""{0}""", sServer))
                     Console.WriteLine(String.Format("Database Name     : ""{0}""", sDatabase))
                     Console.WriteLine(String.Format("DBParm            : ""{0}""", sDBParm))

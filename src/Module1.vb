@@ -14,9 +14,9 @@ Module Module1
             Dim sQuery As String = String.Empty
 
             Try
-                ' SetWindowSize throws when the requested size exceeds the largest possible window,
-                ' it and Clear when output has no console window, so failures are ignored and the report
-                ' still prints.
+                ' SetWindowSize throws when the requested size exceeds the largest possible window
+                ' or no console window exists, so failures are ignored and the report still
+                ' prints.
                 Console.Clear()
                 Console.SetWindowSize(160, 24)
             Catch
